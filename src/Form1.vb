@@ -238,13 +238,12 @@ Public Class Form1
                 Label1.Font = New System.Drawing.Font(Label1.Font.Name, 10, Label1.Font.Style, Label1.Font.Unit)
                 For i = 1 To 3
                     Label1.BackColor = Color.Red
-                    ' Refresh forces a repaint on each flash, because Sleep keeps the message loop
-                    ' from painting.
-                    Me.Refresh()
+                    ' DoEvents lets each flash repaint before Sleep blocks the UI thread.
+                    My.Application.DoEvents()
                     System.Media.SystemSounds.Exclamation.Play() ' Play System Exclamation sound
                     System.Threading.Thread.Sleep(100)
                     Label1.BackColor = Color.White
-                    Me.Refresh()
+                    My.Application.DoEvents()
                     System.Media.SystemSounds.Exclamation.Play() ' Play System Exclamation sound
                     System.Threading.Thread.Sleep(100)
                 Next
