@@ -79,6 +79,8 @@ Public Class Form1
             ' False overwrites any existing file. The output is always written as UTF-16
             ' (Encoding.Unicode), whatever the input encoding.
             Dim objWriter As New StreamWriter(sk5_cvf_outfile, False, System.Text.Encoding.Unicode)
+            ' Finally closes both files even when a number can't be read and the loop throws.
+            Try
 
             'initialize some stuff
             j = 0 'j is the flag to start copying lines
@@ -221,9 +223,11 @@ Public Class Form1
                 End If
             Loop Until sk5_cvf_edited Is Nothing
 
+            Finally
             'close all channels
             objReader.Close()
             objWriter.Close()
+            End Try
 
             temp_label = Label1.Text
             old_font_size = Label1.Font.Size

@@ -70,6 +70,9 @@ Public Class Form1Tests
             "	Position ( 1 2 4.5 )", "	Direction ( 0 -200 0 )",
             "	Position ( -1 2 -3 )", "	Direction ( 0 180 0 )",
             "	EngineData ( x )", "	Position ( 1 2 3 )", ")"}, IO.File.ReadAllLines(output))
+        ' A number that can't be read stops the drop, but both files are closed and the lines before it kept.
+        Assert.Throws(Of TargetInvocationException)(Function() Drop("bad.cvf", "Tr_CabViewFile (" & vbLf & "Position ( a 1 1 )"))
+        Assert.Equal({"Tr_CabViewFile ("}, IO.File.ReadAllLines(Path.Combine(folder, "bad_rv.cvf")))
     End Sub
 
     <Fact>
