@@ -37,7 +37,7 @@ Public Class Form1
             sk5_cvf_line = CType(e.Data.GetData(DataFormats.FileDrop), String())
 
             'we only care about the first file found in the array
-            sk5_cvf_infile = CStr(sk5_cvf_line(0))
+            sk5_cvf_infile = sk5_cvf_line(0)
 
             'data validatiosn code
             If Mid(sk5_cvf_infile, sk5_cvf_infile.Length - 3, 4) <> ".cvf" And Mid(sk5_cvf_infile, sk5_cvf_infile.Length - 3, 4) <> ".CVF" Then
@@ -130,7 +130,7 @@ Public Class Form1
                         ' IndexOf is 0-based but Mid is 1-based, so pos_start + 2 starts just
                         ' after "(". For "Position ( 1 2 3 )" the "(" is at index 9 and Mid from
                         ' 11 gives " 1 2 3 )".
-                        sk5_cvf_line_split = CStr(Mid(sk5_cvf_edited, pos_start + 2))
+                        sk5_cvf_line_split = Mid(sk5_cvf_edited, pos_start + 2)
                         sk5_cvf_line = Split(sk5_cvf_line_split, " ")
                         ' Only non-empty tokens are counted, so extra spaces do no harm. Only the
                         ' first three are used, which leaves out the trailing ")".
@@ -171,7 +171,7 @@ Public Class Form1
                             m = 1 'MSTSBlnd1.5 did not accept more than 6.
                         End If
                         dir_start = sk5_cvf_edited.IndexOf("(")
-                        sk5_cvf_line_split = CStr(Mid(sk5_cvf_edited, dir_start + 2))
+                        sk5_cvf_line_split = Mid(sk5_cvf_edited, dir_start + 2)
                         sk5_cvf_line = Split(sk5_cvf_line_split, " ")
                         text_arr_num = 1
                         For posn_num = 0 To (sk5_cvf_line.Length - 1)
